@@ -298,6 +298,7 @@ Partial Public Class MainPage
 
     Private Sub ButtonCM_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles ButtonCM.Click
         GridMap.Visibility = Windows.Visibility.Collapsed
+        DialogFLG = False
     End Sub
 
     Private Sub FirstListBox_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles FirstListBox.SelectionChanged
