@@ -131,9 +131,9 @@ Partial Public Class MainPage
         pinfo.Add(New PicInfo With {._TTL = "FileSize", ._Data1 = ex.FileSize})
 
         Dim xx As Integer = 0
-        ' A degree value of zero counts as no GPS data. DLat then stays 0.0, which also keeps the
+        ' A value of zero counts as no GPS data. DLat then stays 0.0, which also keeps the
         ' map from opening.
-        If ex.GpsLatitude(0) > 0.0 Then
+        If ex.GpsLatitude.Sum() > 0.0 Then
             xx = 1
             If ex.GpsLatitudeRef <> ExifGpsLatitudeRef.North Then
                 xx = -1
@@ -146,7 +146,7 @@ Partial Public Class MainPage
             DLat = 0.0
             pinfo.Add(New PicInfo With {._TTL = "GpsLatitude", ._Data1 = "-"})
         End If
-        If ex.GpsLongitude(0) > 0.0 Then
+        If ex.GpsLongitude.Sum() > 0.0 Then
             xx = 1
             If ex.GpsLongitudeRef <> ExifGpsLongitudeRef.East Then
                 xx = -1
@@ -253,6 +253,7 @@ Partial Public Class MainPage
         ' Re-encodes at quality 100, and no EXIF orientation tag is written, so the result shows
         ' upright without further turning.
         WBC.SaveJpeg(Msx, WBC.PixelWidth, WBC.PixelHeight, 0, 100)
+        Msx.Position = 0
         Return Msx
 
     End Function
@@ -302,8 +303,8 @@ Partial Public Class MainPage
     End Sub
 
     Private Sub FirstListBox_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles FirstListBox.SelectionChanged
-        ' The map opens only when the photo had a latitude.
-        If DLat <> 0.0 Then
+        ' The map opens only when a row is selected and the photo had a latitude.
+        If DLat <> 0.0 AndAlso FirstListBox.SelectedIndex >= 0 Then
             centMap(DLat, Dlon)
         End If
     End Sub

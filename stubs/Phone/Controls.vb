@@ -61,6 +61,16 @@ Namespace System.Windows.Controls
         Private _selectedIndex As Integer = -1
         Public Event SelectionChanged As EventHandler(Of SelectionChangedEventArgs)
 
+        Public Shadows Property ItemsSource As IEnumerable
+            Get
+                Return MyBase.ItemsSource
+            End Get
+            Set(value As IEnumerable)
+                MyBase.ItemsSource = value
+                SelectedIndex = -1
+            End Set
+        End Property
+
         Public Property SelectedIndex As Integer
             Get
                 Return _selectedIndex

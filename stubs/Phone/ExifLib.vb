@@ -31,6 +31,7 @@ Namespace ExifLib
     Public Class ExifReader
         Public Shared Function ReadJpeg(stream As Stream, fileName As String) As JpegInfo
             Dim directories = JpegMetadataReader.ReadMetadata(stream)
+            stream.Position = 0
             Dim ifd0 = directories.OfType(Of ExifIfd0Directory)().FirstOrDefault()
             Dim gps = directories.OfType(Of GpsDirectory)().FirstOrDefault()
             Dim frame = directories.OfType(Of JpegDirectory)().First()

@@ -45,7 +45,6 @@ Namespace System.Windows.Media.Imaging
 
         Public Sub SetSource(streamSource As Stream)
             Dim bytes As New MemoryStream()
-            streamSource.Position = 0
             streamSource.CopyTo(bytes)
             Using decoded = SKBitmap.Decode(bytes.ToArray()), bitmap = decoded.Copy(SKColorType.Bgra8888)
                 PixelWidth = bitmap.Width

@@ -101,6 +101,7 @@ Public Class MainPageTests
         Assert.Equal(Colors.Yellow, CType(pin.Background, SolidColorBrush).Color)
         page.FindName("ButtonCM").Tap()
         Choose("ButtonFile", "gps2.jpg")
+        Assert.Equal(Visibility.Collapsed, overlay.Visibility)
         list.SelectedIndex = 2
         Assert.Same(pin, map.Children.Single())
         Assert.Equal({48.858, 2.2945}, {Math.Round(pin.Location.Latitude, 6), Math.Round(pin.Location.Longitude, 6)})
