@@ -30,7 +30,7 @@ Partial Public Class MainPage
 
     Private pinfo As New List(Of PicInfo)
     Private DLat As Double = 0.0
-    Private Dlon As Double = 0.0
+    Private DLon As Double = 0.0
 
     ''' <summary>
     ''' True while the map overlay is open, so that Back closes the overlay instead of leaving the
@@ -130,16 +130,16 @@ Partial Public Class MainPage
         pinfo.Add(New PicInfo With {._TTL = "FileName", ._Data1 = ex.FileName})
         pinfo.Add(New PicInfo With {._TTL = "FileSize", ._Data1 = ex.FileSize})
 
-        Dim xx As Integer = 0
+        Dim sign As Integer = 0
         ' A value of zero counts as no GPS data. DLat then stays 0.0, which also keeps the
         ' map from opening.
         If ex.GpsLatitude.Sum() > 0.0 Then
-            xx = 1
+            sign = 1
             If ex.GpsLatitudeRef <> ExifGpsLatitudeRef.North Then
-                xx = -1
+                sign = -1
             End If
             ' For example, 35° 30' 36" S gives -(35 + 30/60 + 36/3600) = -35.51.
-            DLat = xx * (ex.GpsLatitude(0) + (ex.GpsLatitude(1) / 60.0) + (ex.GpsLatitude(2) / 60.0 / 60.0))
+            DLat = sign * (ex.GpsLatitude(0) + (ex.GpsLatitude(1) / 60.0) + (ex.GpsLatitude(2) / 60.0 / 60.0))
 
             pinfo.Add(New PicInfo With {._TTL = "GpsLatitude", ._Data1 = DLat})
         Else
@@ -147,14 +147,14 @@ Partial Public Class MainPage
             pinfo.Add(New PicInfo With {._TTL = "GpsLatitude", ._Data1 = "-"})
         End If
         If ex.GpsLongitude.Sum() > 0.0 Then
-            xx = 1
+            sign = 1
             If ex.GpsLongitudeRef <> ExifGpsLongitudeRef.East Then
-                xx = -1
+                sign = -1
             End If
-            Dlon = xx * (ex.GpsLongitude(0) + (ex.GpsLongitude(1) / 60.0) + (ex.GpsLongitude(2) / 60.0 / 60.0))
-            pinfo.Add(New PicInfo With {._TTL = "GpsLongitude", ._Data1 = Dlon})
+            DLon = sign * (ex.GpsLongitude(0) + (ex.GpsLongitude(1) / 60.0) + (ex.GpsLongitude(2) / 60.0 / 60.0))
+            pinfo.Add(New PicInfo With {._TTL = "GpsLongitude", ._Data1 = DLon})
         Else
-            Dlon = 0.0
+            DLon = 0.0
             pinfo.Add(New PicInfo With {._TTL = "GpsLongitude", ._Data1 = "-"})
         End If
 
@@ -170,7 +170,7 @@ Partial Public Class MainPage
 
         CapImage = Nothing
         If angle > 0 Then
-            CapImage = ROtateSRM(e.ChosenPhoto, angle)
+            CapImage = RotateJpeg(e.ChosenPhoto, angle)
         Else
             CapImage = e.ChosenPhoto
         End If
@@ -202,12 +202,12 @@ Partial Public Class MainPage
                 ' SetSource has read the stream, so it is rewound to save the whole file.
                 CapImage.Seek(0, System.IO.SeekOrigin.Begin)
 
-                Dim [lib] As New MediaLibrary
+                Dim library As New MediaLibrary
                 ' A new GUID gives each saved picture a unique name.
                 Dim fn As String = System.Guid.NewGuid().ToString()
 
                 Try
-                    Dim picc As Picture = [lib].SavePicture(fn, CapImage)
+                    Dim picc As Picture = library.SavePicture(fn, CapImage)
                 Catch ex1 As Exception
                     MessageBox.Show(ex1.ToString(), "Save Error", MessageBoxButton.OK)
                 End Try
@@ -216,7 +216,7 @@ Partial Public Class MainPage
 
     End Sub
 
-    Private Function ROtateSRM(ByVal strm As Stream, angle As Integer) As Stream
+    Private Function RotateJpeg(ByVal strm As Stream, angle As Integer) As Stream
 
         strm.Position = 0
         Dim BI As New Windows.Media.Imaging.BitmapImage
@@ -273,9 +273,9 @@ Partial Public Class MainPage
             End If
         Next
 
-        Dim ChFLG As Boolean = False
+        Dim NewPinFLG As Boolean = False
         If cpin Is Nothing Then
-            ChFLG = True
+            NewPinFLG = True
             cpin = New Maps.Pushpin
         End If
 
@@ -287,7 +287,7 @@ Partial Public Class MainPage
 
         cpin.Background = New SolidColorBrush(Colors.Yellow)
 
-        If ChFLG = True Then
+        If NewPinFLG = True Then
             Map1.Children.Add(cpin)
         Else
             cpin.UpdateLayout()
@@ -305,7 +305,7 @@ Partial Public Class MainPage
     Private Sub FirstListBox_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles FirstListBox.SelectionChanged
         ' The map opens only when a row is selected and the photo had a latitude.
         If DLat <> 0.0 AndAlso FirstListBox.SelectedIndex >= 0 Then
-            centMap(DLat, Dlon)
+            centMap(DLat, DLon)
         End If
     End Sub
 
