@@ -198,7 +198,7 @@ Partial Public Class MainPage
 
         ' Only camera shots are saved; gallery picks are already in the library.
         If captFlag Then
-            If CapImage Is Nothing = False Then
+            If CapImage IsNot Nothing Then
                 ' SetSource has read the stream, so it is rewound to save the whole file.
                 CapImage.Seek(0, System.IO.SeekOrigin.Begin)
 
@@ -207,7 +207,7 @@ Partial Public Class MainPage
                 Dim fn As String = System.Guid.NewGuid().ToString()
 
                 Try
-                    Dim picc As Picture = library.SavePicture(fn, CapImage)
+                    library.SavePicture(fn, CapImage)
                 Catch ex1 As Exception
                     MessageBox.Show(ex1.ToString(), "Save Error", MessageBoxButton.OK)
                 End Try
@@ -259,8 +259,8 @@ Partial Public Class MainPage
     End Function
 
 
-    Private Sub centMap(lat As String, lon As String)
-        Map1.Center = New GeoCoordinate(CDbl(lat), CDbl(lon))
+    Private Sub centMap(lat As Double, lon As Double)
+        Map1.Center = New GeoCoordinate(lat, lon)
         Dim ploc As Microsoft.Phone.Controls.Maps.Platform.Location
         Dim cpin As Maps.Pushpin = Nothing
 
